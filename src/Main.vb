@@ -613,7 +613,7 @@ Public Class Main
             ' Init
             DumpSize = 0
             DumpTime = DateTime.Now
-            DumpActualFile = DumpFile & "-" & DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss") & ".ts"
+            DumpActualFile = DumpFile & "-" & DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss-fff") & ".ts"
             DumpFileNumber = 1
 
             ' Create Stream
@@ -654,7 +654,7 @@ Public Class Main
                 ' Start new session
                 DumpSize = 0
                 DumpTime = DateTime.Now
-                DumpActualFile = DumpFile & "-" & DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss") & ".ts"
+                DumpActualFile = DumpFile & "-" & DateTime.Now.ToString("yyyy-MM-dd-HH-mm-ss-fff") & ".ts"
                 DumpFileNumber += 1
 
                 ' Open stream
