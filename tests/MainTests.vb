@@ -151,7 +151,7 @@ Public Class MainTests
     Public Sub UDPRawCountsDatagramsBadLengthAndFrequency()
         Dim Datagrams As New List(Of Byte())
         For d As Integer = 0 To 2
-            Datagrams.Add(Enumerable.Range(0, 7).SelectMany(Function(i) Pkt(&H101, (d * 7 + i) Mod 16)).ToArray)
+            Datagrams.Add(Enumerable.Range(d * 7, 7).SelectMany(Function(i) Pkt(&H101, i Mod 16)).ToArray)
         Next
         Datagrams.Add(New Byte(99) {})
         Using Form As Main = RunUDP(False, 5000, Datagrams)
