@@ -30,8 +30,8 @@ Public Module Packets
     ''' <summary>
     ''' PAT naming program 1 on the PMT PID 0x100.
     ''' </summary>
-    Public Function PAT(Optional ByVal Version As Integer = 0) As Byte()
-        Return Pkt(0, 0, True, Section(0, Version, 0, 1, &HE1, 0))
+    Public Function PAT(Optional ByVal Version As Integer = 0, Optional ByVal CC As Integer = 0) As Byte()
+        Return Pkt(0, CC, True, Section(0, Version, 0, 1, &HE1, 0))
     End Function
 
     ''' <summary>
