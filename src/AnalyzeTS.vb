@@ -571,10 +571,11 @@ Public Class AnalyzeTS
     Public Sub AnalyzePAT(ByVal MPEG_payload_unit_start_indicator As Boolean, ByVal PayloadPointer As Integer, ByVal PayloadLength As Integer, ByVal Packet() As Byte)
 
         ' Verify section_syntax_indicator = 1
-        If (Packet(PayloadPointer + 2) And &HC0) <> &H80 Then SendPATMessage("ERROR: Invalid section_syntax_indicator")
+        If PayloadLength > 2 AndAlso (Packet(PayloadPointer + 2) And &HC0) <> &H80 Then SendPATMessage("ERROR: Invalid section_syntax_indicator")
         ' The offsets here assume pointer_field is 0, so table_id is at +1 and section_length at
-        ' +2/+3. Only sections with current_next_indicator set, bit 0 of byte 6, are decoded.
-        If MPEG_payload_unit_start_indicator = True AndAlso (Packet(PayloadPointer + 6) And &H1) = &H1 Then
+        ' +2/+3. Only sections with current_next_indicator set, bit 0 of byte 6, are decoded, and
+        ' only when the payload holds the header up to last_section_number at +8.
+        If MPEG_payload_unit_start_indicator = True AndAlso PayloadLength > 8 AndAlso (Packet(PayloadPointer + 6) And &H1) = &H1 Then
 
             ' Analyse version_number // version_number - 5 bits
             Dim PAT_version_number As Byte = (Packet(PayloadPointer + 6) And &H3E) >> 1
@@ -655,10 +656,10 @@ Public Class AnalyzeTS
     Public Sub AnalyzePMT(ByVal MPEG_PID As Integer, ByVal MPEG_payload_unit_start_indicator As Boolean, ByVal PayloadPointer As Integer, ByVal PayloadLength As Integer, ByVal Packet() As Byte)
 
         ' Verify section_syntax_indicator = 1
-        If (Packet(PayloadPointer + 2) And &HC0) <> &H80 Then SendPMTMessage("ERROR: Invalid section_syntax_indicator for PID=" + MPEG_PID.ToString)
-        ' Same offset assumption and current_next_indicator filter as AnalyzePAT, with the version
-        ' tracked per PMT PID.
-        If MPEG_payload_unit_start_indicator = True AndAlso (Packet(PayloadPointer + 6) And &H1) = &H1 Then
+        If PayloadLength > 2 AndAlso (Packet(PayloadPointer + 2) And &HC0) <> &H80 Then SendPMTMessage("ERROR: Invalid section_syntax_indicator for PID=" + MPEG_PID.ToString)
+        ' Same offset assumption, current_next_indicator filter and header length check as
+        ' AnalyzePAT, with the version tracked per PMT PID.
+        If MPEG_payload_unit_start_indicator = True AndAlso PayloadLength > 8 AndAlso (Packet(PayloadPointer + 6) And &H1) = &H1 Then
 
             ' Analyse version_number // version_number - 5 bits
             Dim PMT_version_number As Byte = (Packet(PayloadPointer + 6) And &H3E) >> 1
@@ -714,7 +715,7 @@ Public Class AnalyzeTS
                 If SectionLength > 1021 Then SendPMTMessage("ERROR: section_length shall not exceed 1021")
 
                 ' Slot 9 & 10
-                SendPMTMessage("INFO:  * PCR_PID             = " + ((Packet(PayloadPointer + 9) And &H1F) * &H100 + Packet(PayloadPointer + 10)).ToString)
+                If PayloadLength > 10 Then SendPMTMessage("INFO:  * PCR_PID             = " + ((Packet(PayloadPointer + 9) And &H1F) * &H100 + Packet(PayloadPointer + 10)).ToString)
 
 
             End If

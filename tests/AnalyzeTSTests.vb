@@ -75,6 +75,27 @@ Public Class AnalyzeTSTests
     End Sub
 
     <Fact>
+    Public Sub SectionsCutShortByTheAdaptationFieldAreNotReadPastThePacket()
+        Dim Analyzer As New AnalyzeTS
+        Dim Messages As New List(Of String)
+        AddHandler Analyzer.OnNewPMTMessage, Sub(M) Messages.Add(M)
+        ' PAT and PMT starts that stop after table_id, after one more byte, and (PMT) before
+        ' PCR_PID, each at the end of a packet filled by its adaptation field.
+        Dim CC As Integer = 0
+        For Each Payload As Byte() In {New Byte() {0, 0}, New Byte() {0, 0, &HB0}, New Byte() {0, 2}, New Byte() {0, 2, &HB0}, New Byte() {0, 2, &HB0, &H12, 0, 1, &HC1, 0, 0}}
+            Dim P() As Byte = Pkt(If(Payload(1) = 0, 0, &H100), CC Mod 16, True)
+            P(3) = P(3) Or &H20
+            P(4) = CByte(183 - Payload.Length)
+            Array.Copy(Payload, 0, P, 188 - Payload.Length, Payload.Length)
+            Analyzer.NewPacket(P)
+            CC += 1
+        Next
+        Assert.Equal(2, Info(Analyzer, 0).Received)
+        Assert.Equal(3, Info(Analyzer, &H100).Received)
+        Assert.Contains("INFO: New PMT PID=256 found with version 0", Messages)
+    End Sub
+
+    <Fact>
     Public Sub StreamDescriptionNamesAudioAndVideoIds()
         Dim Analyzer As New AnalyzeTS
         Assert.Equal("Stream ID=0xD1 (Audio stream number #17)", Analyzer.StreamDescription(&HD1))
