@@ -87,7 +87,8 @@ Public Class Main
                 DataReceived.Columns.Add("StreamPriority", GetType(Integer))
                 DataReceived.Columns.Add("StreamError", GetType(Integer))
 
-                For Each PIDKey In Analyzer.TSPIDS.Keys
+                ' The worker keeps adding PIDs while this runs, so the keys are read from a copy.
+                For Each PIDKey In CType(Analyzer.TSPIDS.Clone, Hashtable).Keys
 
                     DataRowReceived = DataReceived.NewRow
                     ' X4 pads to four uppercase hex digits, so the string sort "PID ASC" matches

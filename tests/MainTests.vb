@@ -92,6 +92,22 @@ Public Class MainTests
     End Sub
 
     <Fact>
+    Public Sub FileRunRefreshesWhileNewPIDsArrive()
+        ' 8144 PIDs appear one by one, 10 null packets apart, so the timer refreshes the PIDs
+        ' table while the reader is still adding to it.
+        Dim Path As String = IO.Path.Combine(TempFolder, "pids.ts")
+        Using Stream As New IO.FileStream(Path, IO.FileMode.Create)
+            For PID As Integer = &H20 To &H1FEF
+                Stream.Write(Pkt(PID, 0), 0, 188)
+                For i As Integer = 1 To 10 : Stream.Write(NullPacket, 0, 188) : Next
+            Next
+        End Using
+        Using Form As Main = RunFile(Path)
+            Assert.Contains("Number of PIDs      : 8145", Text(Form, "tbTSStats"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PauseKeepsPIDsAndMessagesButUpdatesStatistics()
         Using Form As Main = RunFile(SmallFile, Sub(F) Ctl(Of CheckBox)(F, "cbPause").Checked = True)
             Assert.Contains("Received packets    : 4", Text(Form, "tbTSStats"))
