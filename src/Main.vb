@@ -194,6 +194,7 @@ Public Class Main
 
             ' Liste PIDs
             PreviousPIDs = New Hashtable
+            Previous_Input_TSPacketsReceived = 0
 
             ' Disabling of commands
             rbRAW.Enabled = False
