@@ -556,6 +556,9 @@ Public Class Main
         ' shown.
         UpdateStatsNow()
 
+        ' A worker that failed also ends here, so its error is shown once the window is restored.
+        If Not IsNothing(e.Error) Then MessageBox.Show(e.Error.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
+
     End Sub
 
     ' Gestion des messageä internes
