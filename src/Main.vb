@@ -330,7 +330,7 @@ Public Class Main
                 Else
 
                     ' Sync byte check
-                    If TempBuffer(0) <> 71 Then
+                    If TempBuffer(0) <> Analyzer.TSSynchro Then
 
                         ' StreamResynchronization
                         Input_BadLength += 1
@@ -339,7 +339,7 @@ Public Class Main
                         ' index, so "still 200" means none was found.
                         NextPacket = 200
                         For i = 1 To 187
-                            If (TempBuffer(i) = 71) AndAlso (i < NextPacket) Then NextPacket = i
+                            If (TempBuffer(i) = Analyzer.TSSynchro) AndAlso (i < NextPacket) Then NextPacket = i
                         Next
                         If NextPacket < 200 Then
                             ' This seeks back so the next read starts on the found sync byte. For
