@@ -311,7 +311,7 @@ Public Class Main
             Input_BadLength = 0
 
             ' Create Stream
-            Dim tempFile As Integer = 0
+            Dim BytesRead As Integer = 0
             FileFinished = False
             MyStream = New System.IO.FileStream(StreamLocation, System.IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read, 188, IO.FileOptions.SequentialScan)
             MyStream.Position = 0
@@ -321,10 +321,10 @@ Public Class Main
             Do While (bwReader.CancellationPending = False) And (FileFinished = False)
 
                 ' Reading a paquet
-                tempFile = MyStream.Read(TempBuffer, 0, 188)
+                BytesRead = MyStream.Read(TempBuffer, 0, 188)
 
                 ' Verifier que le flux existe toujours
-                If tempFile <> 188 Then
+                If BytesRead <> 188 Then
                     FileFinished = True
 
                 Else
