@@ -386,7 +386,7 @@ Public Class Main
             ' One buffer is reused for every packet in a datagram, so its contents hold only for
             ' the duration of the calls below.
             Dim PacketBuffer() As Byte = Array.CreateInstance(GetType(Byte), 188)
-            Dim RecipitentInfo As System.Net.IPEndPoint
+            Dim RemoteEndPoint As System.Net.IPEndPoint
 
             ' Infos UDP
             Dim FirstConnection As Boolean = True
@@ -403,15 +403,15 @@ Public Class Main
             ListenUdp.JoinMulticastGroup(StreamAddress.Address)
 
             ' UDP routine
-            RecipitentInfo = Nothing
+            RemoteEndPoint = Nothing
             Input_Source = "Unknown"
 
             Do While (bwReader.CancellationPending = False)
 
                 ' Reception RTP
                 Try
-                    TempPacket = ListenUdp.Receive(RecipitentInfo)
-                    Input_Source = RecipitentInfo.Address.ToString & ":" & RecipitentInfo.Port.ToString
+                    TempPacket = ListenUdp.Receive(RemoteEndPoint)
+                    Input_Source = RemoteEndPoint.Address.ToString & ":" & RemoteEndPoint.Port.ToString
                     Input_PacketsReceived += 1
                 Catch ex As Exception
                     TempPacket = Nothing
