@@ -385,7 +385,7 @@ Public Class Main
             Dim TempPacket() As Byte
             ' One buffer is reused for every packet in a datagram, so its contents hold only for
             ' the duration of the calls below.
-            Dim PacketBuffer() As Byte = Array.CreateInstance(GetType(Byte), 188)
+            Dim PacketBuffer(187) As Byte
             Dim RemoteEndPoint As System.Net.IPEndPoint
 
             ' Infos UDP
