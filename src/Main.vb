@@ -577,7 +577,7 @@ Public Class Main
 
 #Region " Gui processing "
 
-    Private Sub btBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btBrowseInput.Click
+    Private Sub btBrowseInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btBrowseInput.Click
         If ofd.ShowDialog() = Windows.Forms.DialogResult.OK Then
             tbFileName.Text = ofd.FileName
         End If
