@@ -561,7 +561,7 @@ Public Class Main
 
     End Sub
 
-    ' Gestion des messageä internes
+    ' Gestion des messages internes
 
     Public Sub ShowTSMessage(ByVal Message As String)
         MessageTS = MessageTS & DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss") & " - " & Message & vbCrLf
@@ -705,7 +705,7 @@ Public Class Main
     Private StreamLocation As String = ""
     Private StreamAddress As System.Net.IPEndPoint = Nothing
 
-    ' TS Reader Params
+    ' Dump Params
     Private DumpMode As Integer = 0
     Private DumpFile As String = ""
     ''' <summary>
