@@ -107,10 +107,10 @@ Public Class AnalyzeTS
         If (Packet(1) And &H40) = &H40 Then TSStartIndicator = True
         Dim TSTPriority As Boolean = False
         If (Packet(1) And &H20) = &H20 Then TSTPriority = True
-        Dim PID As Integer = CInt((Packet(1) And &H1F) << 8) + Packet(2)
-        Dim TSSControl As Integer = CInt(Packet(3) And &HC0) >> 6
-        Dim AdaptationFieldControl As Integer = CInt(Packet(3) And &H30) >> 4
-        Dim ContinuityCounter As Integer = CInt(Packet(3) And &HF)
+        Dim PID As Integer = ((Packet(1) And &H1F) << 8) + Packet(2)
+        Dim TSSControl As Integer = (Packet(3) And &HC0) >> 6
+        Dim AdaptationFieldControl As Integer = (Packet(3) And &H30) >> 4
+        Dim ContinuityCounter As Integer = Packet(3) And &HF
 
         ' Verify if the PID is allready known
         If TSPIDS.ContainsKey(PID) = False Then
